@@ -1,0 +1,54 @@
+Partial Class PropertyColoring
+    Inherits TORTERIO.PlugInLib.AbstractPlugInUC
+
+    Friend WithEvents cmdLoadCollectedValues As System.Windows.Forms.Button
+    Friend WithEvents cmbCategory As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbProperties As System.Windows.Forms.ComboBox
+    Friend WithEvents lblCategory As System.Windows.Forms.Label
+    Friend WithEvents lblPropertyName As System.Windows.Forms.Label
+    Friend WithEvents dgColor As TORTERIO.TORTERIO_DataGridView
+    Friend WithEvents chkCurrCat As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdRefresh As System.Windows.Forms.Button
+    Friend WithEvents chkCurrProp As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdClearColorTable As System.Windows.Forms.Button
+    Friend WithEvents dlgColor As System.Windows.Forms.ColorDialog
+    Friend WithEvents lstCond As System.Windows.Forms.ListView
+    Friend WithEvents cmdClearCond As System.Windows.Forms.Button
+    Friend WithEvents lstcolCat As System.Windows.Forms.ColumnHeader
+    Friend WithEvents lstcolProp As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chkColorUp As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdAddCond As System.Windows.Forms.Button
+    Friend WithEvents chkRemFields As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdSave As System.Windows.Forms.Button
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents chkLegend As System.Windows.Forms.CheckBox
+    Friend WithEvents chkUsedColor As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPrintFull As System.Windows.Forms.CheckBox
+    Friend WithEvents cmnuDG As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuSetActive As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSetInactive As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnusep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSetColor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSetTransparency As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnusep3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuDeleteRows As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolTipMain As System.Windows.Forms.ToolTip
+    Friend WithEvents cmdHelp As System.Windows.Forms.Button
+    Friend WithEvents hlp As System.Windows.Forms.HelpProvider
+    Friend WithEvents chkShowEmpties As System.Windows.Forms.CheckBox
+    Friend WithEvents tabOptions As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents cmdConfigLegend As Button
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn8 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn9 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn10 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn11 As DataGridViewTextBoxColumn
+End Class
