@@ -958,4 +958,10 @@ Imports TORTERIO.TORTERIOGeometrics
         Return New Drawing.Size(tMaxHeaderHeight, tMaxXPos)
     End Function
 
+    ''' <summary>
+    ''' One entry of the legend.
+    ''' </summary>
+    Public Class Eintrag
+    End Class
+
 End Class

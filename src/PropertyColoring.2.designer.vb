@@ -34,7 +34,7 @@ Partial Class PropertyColoring
     Friend WithEvents mnuDeleteRows As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents toolTipMain As System.Windows.Forms.ToolTip
     Friend WithEvents cmdHelp As System.Windows.Forms.Button
-    Friend WithEvents hlp As System.Windows.Forms.HelpProvider
+    Friend WithEvents hlp As TORTERIO.BLL.TORTERIOHelpProvider
     Friend WithEvents chkShowEmpties As System.Windows.Forms.CheckBox
     Friend WithEvents tabOptions As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel

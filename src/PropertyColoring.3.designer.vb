@@ -64,7 +64,7 @@ Partial Class PropertyColoring
     Private m_CurrentColor As Legend.Eintrag
     Public FarbenLoeschenVorFaerben As Boolean = True
 
-    Private m_DefaultLegend As DataTable = Legend.GetDefaultLegend()
+    Private m_DefaultLegend As Legend = Legend.GetDefaultLegend()
     Private m_DoubleClicked As Boolean = False
     Private m_UIThreadctx As System.Threading.SynchronizationContext
 #End Region

@@ -66,6 +66,30 @@ Partial Public Class PropertyColoring
 	End Sub
 
 	''' <summary>
+	''' The drawing object whose key (RKVId, else Name) is the collected key, or Nothing.
+	''' </summary>
+	Private Function GetGPFromKey(ByVal Key As String) As ISHGBase
+		Return XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects.Cast(Of ISHGBase).FirstOrDefault(Function(tGP) If(tGP.RKVId <> String.Empty, tGP.RKVId, tGP.Name) = Key)
+	End Function
+
+	''' <summary>
+	''' Whether the values collected under Key hold the row's category and property with a value that
+	''' this colour row stands for.
+	''' </summary>
+	Private Function GetCategoriCongategoryAndPropertyName(ByVal Key As String, ByVal dr As DataRow) As Boolean
+		If Not m_CollectedData.ContainsKey(Key) OrElse Not m_CollectedData(Key).ContainsKey(dr("PropertyName").ToString) Then Return False
+		Dim pv As TORTERIO.PropertyValue = m_CollectedData(Key)(dr("PropertyName").ToString)
+		Return pv.Category = dr("Category").ToString AndAlso GetColorFromColorTable(pv.Category, pv.Name, CStr(pv.Value), pv.DataType) Is dr
+	End Function
+
+	''' <summary>
+	''' Same test for a drawing object, through its key.
+	''' </summary>
+	Private Function GetGPCategoryAndPropertyName(ByVal GP As ISHGBase, ByVal dr As DataRow) As Boolean
+		Return GetCategoriCongategoryAndPropertyName(If(GP.RKVId <> String.Empty, GP.RKVId, GP.Name), dr)
+	End Function
+
+	''' <summary>
 	''' Entfernt alle Farbenregeln für die Eigenschaftenfärbung.
 	''' </summary>
 	Private Sub ClearPropertyColors()

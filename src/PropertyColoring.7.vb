@@ -1,11 +1,11 @@
-Imports ISH
-Imports ISH.XMLStructure.XMLDocument
-Imports ISH.XMLStructure
-Imports ISH.Interop.Secure.Interface
+Imports TORTERIO
+Imports TORTERIO.XMLStructure.XMLDocument
+Imports TORTERIO.XMLStructure
+Imports TORTERIO.Interop.Secure.Interface
 Imports System.Drawing.Drawing2D
-Imports ISH.ISH2DEngine
+Imports TORTERIO.TORTERIO2DEngine
 Imports System.Timers
-Imports ISH.PlugInLib
+Imports TORTERIO.PlugInLib
 
 Partial Public Class PropertyColoring
     Inherits AbstractPlugInUC
@@ -336,11 +336,11 @@ Partial Public Class PropertyColoring
         cmdRefresh_Click(Nothing, Nothing)
         ' Drawing delegates are registered only while coloring is switched on.
         If chkColorUp.Checked Then
-            XMLDoc.CurrentXMLDoc.GraphDoc.SetExternalDrawObjectsDelegate("PropertyColorHandler", New ISHDocuments.ISHGDocument.ExternalDrawObjects(AddressOf ExtDraw), 99)
-            XMLDoc.CurrentXMLDoc.GraphDoc.SetExternalDrawObjectsDelegate("PropertyColorLegend", New ISHDocuments.ISHGDocument.ExternalDrawObjects(AddressOf LegendExtDraw), 9999)
+            XMLDoc.CurrentXMLDoc.GraphDoc.SetExternalDrawObjectsDelegate("PropertyColorHandler", New TORTERIODocuments.ISHGDocument.ExternalDrawObjects(AddressOf ExtDraw), 99)
+            XMLDoc.CurrentXMLDoc.GraphDoc.SetExternalDrawObjectsDelegate("PropertyColorLegend", New TORTERIODocuments.ISHGDocument.ExternalDrawObjects(AddressOf LegendExtDraw), 9999)
         End If
     End Sub
-    Public Overrides Sub SelectedGraphElementsChanged(Elements As ISHCollections.ISHHashArrayList)
+    Public Overrides Sub SelectedGraphElementsChanged(Elements As TORTERIOCollections.ISHHashArrayList)
     End Sub
     Public Sub UpdateColors()
         If chkColorUp.Checked AndAlso Not m_CollectedData Is Nothing Then
@@ -364,7 +364,7 @@ Partial Public Class PropertyColoring
         If Key.ToLower Like "getcolor:*" Then
             Dim Obj As String = Key.Substring(Key.IndexOf(":") + 1)
             If XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects.ContainsKey(Obj) Then
-                Return GetFinalColor(DirectCast(XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects(Obj), ISHGraphObjects.ISHGBase), False)
+                Return GetFinalColor(DirectCast(XMLDoc.CurrentXMLDoc.GraphDoc.GraphObjects(Obj), TORTERIOGraphObjects.ISHGBase), False)
             End If
         End If
         Return Nothing

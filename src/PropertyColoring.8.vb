@@ -1,8 +1,8 @@
 Imports System.Collections.Specialized
-Imports ISH
-Imports ISH.ISH2DEngine.ISHGraphObjects
-Imports ISH.PlugInLib
-Imports ISH.XMLStructure.XMLDocument
+Imports TORTERIO
+Imports TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects
+Imports TORTERIO.PlugInLib
+Imports TORTERIO.XMLStructure.XMLDocument
 
 Partial Public Class PropertyColoring
     Inherits AbstractPlugInUC

@@ -41,7 +41,7 @@ Partial Public Class PropertyColoring
                 ' Each channel is padded to two hex digits so the strings have a fixed width and
                 ' sort by red, then green, then blue. For example, 255,128,0 gives "#FF8000".
                 ' Without padding, Hex(15) = "F" would sort after "1F".
-                color = "#" & Right("00" & Hex(dr("Red")), 2) & Right("00" & Hex(dr("Green")), 2) & Right("00" & Hex(dr("Blue")), 2)
+                color = "#" & Strings.Right("00" & Hex(dr("Red")), 2) & Strings.Right("00" & Hex(dr("Green")), 2) & Strings.Right("00" & Hex(dr("Blue")), 2)
                 dr("Color") = color
             Next
         End If

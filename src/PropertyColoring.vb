@@ -69,10 +69,9 @@ Partial Public Class PropertyColoring
 
     Private m_HatchStyles As DataTable
     ''' <summary>
-    ''' Because the event is Private, only code inside this class can raise it or attach handlers to
-    ''' it.
+    ''' The handler that CollectedDataChanged invokes on the UI thread.
     ''' </summary>
-    Private Event CollectedDataChanged As EventHandler
+    Private CollectedDataChangedEvent As EventHandler
     Private m_PreviousSelected As List(Of DataGridViewCell)
 
 End Class
