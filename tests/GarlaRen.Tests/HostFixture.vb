@@ -79,6 +79,12 @@ Friend Class HostFixture
         Plugin.cmbProperties.SelectedValue = prop
     End Sub
 
+    ''' <summary>A click on an item of an open menu: the menu raises ItemClicked, then the item's Click.</summary>
+    Public Shared Sub ClickMenuItem(item As ToolStripItem)
+        Invoke(item.Owner, "OnItemClicked", New ToolStripItemClickedEventArgs(item))
+        item.PerformClick()
+    End Sub
+
     ''' <summary>The drawing view as the user sees it.</summary>
     Public Function Screenshot() As Bitmap
         Application.DoEvents()
