@@ -27,7 +27,8 @@ Public Class DataGridViewNumericUpDownCell
     End Property
 
     Public Overrides Sub InitializeEditingControl(rowIndex As Integer, initialFormattedValue As Object, dataGridViewCellStyle As DataGridViewCellStyle)
-        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+        ' The text box cell's own initialisation is left out: it prepares a text box, and Mono's puts one in
+        ' place of this editor.
         Dim column As DataGridViewNumericUpDownColumn = OwningColumn
         Dim editor As DataGridViewNumericUpDownEditingControl = DataGridView.EditingControl
         editor.Minimum = column.Minimum

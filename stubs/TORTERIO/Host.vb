@@ -30,7 +30,9 @@ Namespace TORTERIO.XMLStructure
                     If line.Trim() = "" OrElse line.TrimStart().StartsWith("#") Then Continue For
                     Dim f = line.Split("|"c)
                     If f(0) = "prop" Then
-                        doc.ObjectProperties(key).Add(New PropertyValue(f(2), If(f(4) = "", Nothing, Convert.ChangeType(f(4), Type.GetType(f(3)), CultureInfo.InvariantCulture)), f(2), f(1), f(1), f(3)))
+                        ' An empty text stays "", an empty number or flag has no value.
+                        Dim value As Object = If(f(4) = "" AndAlso f(3) <> "System.String", Nothing, Convert.ChangeType(f(4), Type.GetType(f(3)), CultureInfo.InvariantCulture))
+                        doc.ObjectProperties(key).Add(New PropertyValue(f(2), value, f(2), f(1), f(1), f(3)))
                         Continue For
                     End If
                     Dim pts = f(3).Split(";"c).Select(Function(s) s.Trim().Split(" "c)).Select(Function(xy) New TORTERIOPoint(Double.Parse(xy(0), CultureInfo.InvariantCulture), Double.Parse(xy(1), CultureInfo.InvariantCulture))).ToArray()
