@@ -135,6 +135,25 @@ Namespace TORTERIO
             Controls.Add(menu)
             MainMenuStrip = menu
             AddHandler manager.HelpRequested, Sub(c, topic) MessageBox.Show(Me, topic, "Hilfe")
+            AddHandler View.MouseClick, AddressOf OnSelect
+        End Sub
+
+        ''' <summary>A click selects the objects under it and tells every plug-in.</summary>
+        Private Sub OnSelect(sender As Object, e As MouseEventArgs)
+            Dim doc = XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc?.GraphDoc
+            If doc Is Nothing Then Return
+            Dim selected As New TORTERIOCollections.ISHHashArrayList
+            For Each o As ISHGBase In doc.GraphObjects
+                Dim outline = If(TypeOf o Is ISHGPolyLine, doc.TransformPoints(DirectCast(o, ISHGPolyLine).Points), If(TypeOf o Is ISHGIcon, DirectCast(o, ISHGIcon).ExtendsScreen, Nothing))
+                If outline Is Nothing Then Continue For
+                Using path As New Drawing2D.GraphicsPath
+                    path.AddPolygon(outline)
+                    If path.IsVisible(e.Location) Then selected.Add(If(o.RKVId <> "", o.RKVId, o.Name), o)
+                End Using
+            Next
+            For Each plugIn In m_Manager.PlugIns.Values.Distinct().ToList()
+                plugIn.SelectedGraphElementsChanged(selected)
+            Next
         End Sub
 
         ''' <summary>Where the session is kept between starts; replayed when the window is shown.</summary>

@@ -127,3 +127,34 @@ Public Class GridTests
         End Using
     End Sub
 End Class
+
+''' <summary>J14: the colour table exported to XML and imported again.</summary>
+Public Class DefinitionFileTests
+
+    ''' <summary>Types the file name into the file dialog and confirms it.</summary>
+    Private Shared Sub ChooseFile(f As Form, file As String)
+        If Not HostFixture.AllControls(f).Any(Function(c) c.GetType().Name = "DirComboBox") Then Return
+        HostFixture.AllControls(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+        HostFixture.AllControls(f).OfType(Of Button).First(Function(b) b.Visible AndAlso b IsNot f.CancelButton).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesTheTableAndImportReadsItIntoTheDatabase()
+        Using host As New HostFixture()
+            host.Choose("Raum", "Nutzung")
+            host.Plugin.spbAddCond.PerformClick()
+            Dim file = IO.Path.Combine(host.Folder, "farben.xml")
+            host.OnDialog = Sub(f) ChooseFile(f, file)
+            host.Plugin.cmdExportDefinition.PerformClick()
+            Assert.Contains("<PropertyValue>Lager</PropertyValue>", IO.File.ReadAllText(file))
+
+            host.Plugin.cmdClearColorTable.PerformClick()
+            Assert.Equal(0, host.DataSource.RunQuery("SELECT * FROM T_FM_PROPERTYCOLOR").Rows.Count)
+            host.Answer = DialogResult.Yes
+            host.Plugin.cmdImportOldDefinition.PerformClick()
+            Assert.Equal(4, host.ColorTable().Rows.Count)
+            Assert.Equal(4, host.DataSource.RunQuery("SELECT * FROM T_FM_PROPERTYCOLOR").Rows.Count)
+            Assert.Contains("Definitionen laden...", host.Dialogs)
+        End Using
+    End Sub
+End Class

@@ -25,7 +25,7 @@ Friend Class HostFixture
     Public OnDialog As Action(Of Form)
     Private ReadOnly m_Timer As New Timer With {.Interval = 50}
 
-    Public Sub New(Optional groupLevel As Integer = 100, Optional drawing As String = "sample.drawing", Optional prepare As Action(Of TORTERIODataSource) = Nothing)
+    Public Sub New(Optional groupLevel As Integer = 100, Optional drawing As String = "sample.drawing", Optional prepare As Action(Of TORTERIODataSource) = Nothing, Optional sessionFile As String = Nothing)
         Directory.CreateDirectory(Folder)
         DataSource = CreateDatabase(Folder)
         If prepare IsNot Nothing Then prepare(DataSource)
@@ -38,7 +38,7 @@ Friend Class HostFixture
         Manager.RegisterPlugIn(collector, "GarlaRen.LROOEDataCollector")
         AddHandler m_Timer.Tick, AddressOf AnswerDialogs
         m_Timer.Start()
-        Window = New HostWindow(Manager)
+        Window = New HostWindow(Manager) With {.SessionFile = sessionFile}
         Plugin = DirectCast(Manager.LoadPlugIns(GetType(PropertyColoring).Assembly.Location).Single(), PropertyColoring)
         Window.AddPlugIn(Plugin)
         Window.Show()
@@ -62,6 +62,7 @@ Friend Class HostFixture
             If f.Modal AndAlso f.Visible Then
                 Dialogs.Add(f.Text)
                 OnDialog?.Invoke(f)
+                If f.DialogResult <> DialogResult.None Then Continue For
                 Dim button = AllControls(f).OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = Answer)
                 If button IsNot Nothing Then button.PerformClick() Else f.DialogResult = Answer
             End If
