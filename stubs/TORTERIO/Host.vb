@@ -6,7 +6,6 @@
 '   polyline|<id>|<name>|x y;x y;...       an outline
 '   icon|<id>|<name>|x y[|w h]             a symbol of w x h units (default 1 x 1)
 '   prop|<category>|<name>|<type>|<value>  a property of the object above (type e.g. System.Double)
-Imports System.Drawing.Printing
 Imports System.Globalization
 Imports TORTERIO.PlugInLib
 Imports TORTERIO.TORTERIOGeometrics
@@ -195,26 +194,32 @@ Namespace TORTERIO
             End Using
         End Sub
 
-        ''' <summary>The print document: both overlay passes with IsPrinting set, into the page's margin bounds.</summary>
-        Public Function CreatePrintDocument() As PrintDocument
-            Dim pd As New PrintDocument
-            AddHandler pd.PrintPage, Sub(s, e)
-                                         Dim doc = XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc
-                                         doc.IsPrinting = True
-                                         doc.Marginbounds = e.MarginBounds
-                                         Try
-                                             doc.Draw(e.Graphics, e.MarginBounds, ISHGDocument.OverlayDrawModeEnum.PreparingData, ISHGDocument.OverlayDrawModeEnum.Drawing)
-                                         Finally
-                                             doc.IsPrinting = False
-                                         End Try
-                                     End Sub
-            Return pd
+        ''' <summary>
+        ''' Prints the drawing onto a white page (A4 at 100 dpi, 50 margin): the objects, then both overlay
+        ''' passes with IsPrinting set. The page is drawn into a bitmap, as no printer is needed for a preview.
+        ''' </summary>
+        Public Function PrintPage() As Bitmap
+            Dim page As New Bitmap(827, 1169)
+            Dim doc = XMLStructure.XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc
+            Using g = Graphics.FromImage(page)
+                g.Clear(Color.White)
+                doc.IsPrinting = True
+                doc.Marginbounds = New Rectangle(50, 50, page.Width - 100, page.Height - 100)
+                Try
+                    doc.Draw(g, doc.Marginbounds, ISHGDocument.OverlayDrawModeEnum.PreparingData, ISHGDocument.OverlayDrawModeEnum.Drawing)
+                Finally
+                    doc.IsPrinting = False
+                End Try
+            End Using
+            Return page
         End Function
 
         Private Sub PrintPreview()
-            Using dlg As New PrintPreviewDialog With {.Document = CreatePrintDocument(), .Width = 900, .Height = 700}
+            Using dlg As New Form With {.Text = "Druckvorschau", .Size = New Size(700, 900), .AutoScroll = True}
+                dlg.Controls.Add(New PictureBox With {.Image = PrintPage(), .SizeMode = PictureBoxSizeMode.AutoSize})
                 dlg.ShowDialog(Me)
             End Using
+            View.Invalidate()
         End Sub
     End Class
 End Namespace

@@ -41,8 +41,8 @@ Friend Class HostFixture
         Window = New HostWindow(Manager) With {.SessionFile = sessionFile}
         Plugin = DirectCast(Manager.LoadPlugIns(GetType(PropertyColoring).Assembly.Location).Single(), PropertyColoring)
         Window.AddPlugIn(Plugin)
-        Window.Show()
         Window.OpenDrawing(DrawingFile(drawing))
+        Window.Show()
         Application.DoEvents()
     End Sub
 
@@ -118,9 +118,9 @@ Friend Class HostFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         ' The plug-in listens to the shared session event for good; a closed one must not hear later tests.
         GetType(SessionService).GetField("SessionValueChangedEvent", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        SessionService.Values.Clear()
         Window.Close()
         Window.Dispose()
+        SessionService.Values.Clear()
         m_Timer.Dispose()
         XMLDocument.XMLDoc.CurrentXMLDoc = Nothing
         Try
