@@ -37,9 +37,7 @@ Public Class ColoringTests
 
     <Fact>
     Public Sub AddingAPropertyMakesARowPerValueAndFillsTheRooms()
-        Using host As New HostFixture()
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
+        Using host = HostFixture.Coloured()
             Assert.Equal("Raum;Nutzung", host.Plugin.lstCond.Items.Cast(Of ListViewItem).Single().Tag)
             Assert.True(host.Plugin.chkColorUp.Checked)
             Dim rows = host.ColorTable().Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r("PropertyValue")), Function(r) Color.FromArgb(r("Alpha"), r("Red"), r("Green"), r("Blue")))
@@ -87,9 +85,7 @@ Public Class ColoringTests
 
     <Fact>
     Public Sub RemovingTheConditionClearsTheRooms()
-        Using host As New HostFixture()
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
+        Using host = HostFixture.Coloured()
             host.Plugin.lstCond.Items(0).Selected = True
             host.Plugin.cmdClearCond.PerformClick()
             Assert.Empty(host.Plugin.lstCond.Items)
@@ -100,9 +96,7 @@ Public Class ColoringTests
 
     <Fact>
     Public Sub ColouringOffRemovesTheOverlaysAndOnBringsThemBack()
-        Using host As New HostFixture()
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
+        Using host = HostFixture.Coloured()
             Dim doc = XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc
             host.Plugin.chkColorUp.Checked = False
             Assert.Empty(doc.OverlayNames)

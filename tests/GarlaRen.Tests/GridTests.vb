@@ -3,13 +3,6 @@ Imports TORTERIO.XMLStructure
 ''' <summary>J11-J13: the colour-table grid, its filters and options, the database save and reload.</summary>
 Public Class GridTests
 
-    Private Shared Function Coloured(Optional groupLevel As Integer = 100, Optional prepare As Action(Of TORTERIODataSource) = Nothing) As HostFixture
-        Dim host As New HostFixture(groupLevel:=groupLevel, prepare:=prepare)
-        host.Choose("Raum", "Nutzung")
-        host.Plugin.spbAddCond.PerformClick()
-        Return host
-    End Function
-
     Private Shared Function GridRow(host As HostFixture, value As String) As Integer
         Dim grid = host.Plugin.dgColor
         Return Enumerable.Range(0, grid.RowCount).Single(Function(r) CStr(grid(host.Plugin.colPropertyValue.Index, r).Value) = value)
@@ -23,7 +16,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub ColourCellsShowTheRowsColourAndSortByIt()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim grid = host.Plugin.dgColor
             Dim bmp As New Bitmap(grid.Width, grid.Height)
             ' The first paint formats the cells; Mono shows a cell's new style from the next paint on.
@@ -40,7 +33,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub TheContextMenuSetsActiveSaturationAndPatternAndAsksBeforeDeleting()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim office = host.ColorTable().Select("PropertyValue = 'Büro'").Single()
             SelectRow(host, "Büro")
             host.Plugin.mnuSetInactive.PerformClick()
@@ -68,7 +61,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub TheNumericEditorWritesTheCell()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim grid = host.Plugin.dgColor
             grid.CurrentCell = grid(host.Plugin.colAlpha1.Index, GridRow(host, "Flur"))
             Assert.True(grid.BeginEdit(True))
@@ -83,7 +76,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub FiltersShowUsedCurrentEmptyAndOptionalAsChecked()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim p = host.Plugin
             host.ColorTable().Rows.Add("Ausstattung", "Typ", "Pulver", Nothing, Nothing, Nothing, Nothing, 1, Nothing, 160, 1, 2, 3, -1)
             host.ColorTable().Rows.Add("Raum", "Nutzung", "Keller", Nothing, Nothing, Nothing, Nothing, 1, Nothing, 160, 1, 2, 3, -1)
@@ -110,7 +103,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub SaveWritesTheDatabaseAndReloadClearAndRefreshFollowIt()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             host.Plugin.cmdSave.PerformClick()
             Assert.Equal(4, host.DataSource.RunQuery("SELECT * FROM T_FM_PROPERTYCOLOR").Rows.Count)
             Assert.All(host.ColorTable().Rows.Cast(Of DataRow), Sub(r) Assert.Equal(CheckState.Checked, CType(r("fromDatabase"), CheckState)))

@@ -14,13 +14,6 @@ Public Class HostCallTests
         End Function
     End Class
 
-    Private Shared Function Coloured() As HostFixture
-        Dim host As New HostFixture()
-        host.Choose("Raum", "Nutzung")
-        host.Plugin.spbAddCond.PerformClick()
-        Return host
-    End Function
-
     Private Shared Sub Pump(milliseconds As Integer)
         Dim until = Date.Now.AddMilliseconds(milliseconds)
         While Date.Now < until
@@ -31,7 +24,7 @@ Public Class HostCallTests
 
     <Fact>
     Public Sub AnotherDrawingIsColouredByTheSameCondition()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             host.Window.OpenDrawing(HostFixture.DrawingFile("second.drawing"))
             Dim shot = host.Screenshot()
             Dim office = host.PointIn("R201")
@@ -44,7 +37,7 @@ Public Class HostCallTests
 
     <Fact>
     Public Sub OtherPlugInsAskAnObjectsColour()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim name = GetType(PropertyColoring).FullName
             Assert.Equal(Color.FromArgb(160, Color.Red).ToArgb(), CType(host.Manager.QueryInformation("getcolor:R101", name, "other"), Color).ToArgb())
             Assert.Equal(Color.FromArgb(160, Color.Green).ToArgb(), CType(host.Manager.QueryInformation("GetColor:R103", name, "other"), Color).ToArgb())
@@ -55,7 +48,7 @@ Public Class HostCallTests
 
     <Fact>
     Public Sub PublishedChangesGiveOneRebuildAfterTheTimer()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Dim counter As New CountingCollector
             host.Manager.RegisterPlugIn(counter, "GarlaRen.LROOEDataCollector")
             For i = 1 To 3
@@ -84,7 +77,7 @@ Public Class HostCallTests
 
     <Fact>
     Public Sub PrintingDrawsTheOverlayOnceInFullOrScreenColours()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             Assert.True(host.Plugin.chkPrintFull.Checked)
             Assert.Equal(Color.Red.ToArgb(), PrintedRoom(host).ToArgb())
             host.Plugin.chkPrintFull.Checked = False
@@ -94,7 +87,7 @@ Public Class HostCallTests
 
     <Fact>
     Public Sub HelpGoesToTheHostAndResizingSpreadsTheLists()
-        Using host = Coloured()
+        Using host = HostFixture.Coloured()
             host.Plugin.cmdHelp.PerformClick()
             Assert.Equal({"Hilfe"}, host.Dialogs.ToArray())
             host.Window.PlugInTabs.Width = 600

@@ -46,6 +46,14 @@ Friend Class HostFixture
         Application.DoEvents()
     End Sub
 
+    ''' <summary>A host whose rooms are coloured by Raum/Nutzung.</summary>
+    Public Shared Function Coloured() As HostFixture
+        Dim host As New HostFixture()
+        host.Choose("Raum", "Nutzung")
+        host.Plugin.spbAddCond.PerformClick()
+        Return host
+    End Function
+
     Public Shared Function DrawingFile(name As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)
     End Function
