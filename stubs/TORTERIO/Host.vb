@@ -17,13 +17,12 @@ Namespace TORTERIO.XMLStructure
     Public Class XMLDocument
         Public Class XMLDoc
             Public Shared Property CurrentXMLDoc As XMLDoc
-            Public Property FileName As String
             Public Property GraphDoc As New ISHGDocument
             ''' <summary>The properties of each object, by the object's id, else its name.</summary>
             Public ReadOnly Property ObjectProperties As New Dictionary(Of String, List(Of PropertyValue))
 
             Public Shared Function Load(file As String) As XMLDoc
-                Dim doc As New XMLDoc With {.FileName = file}
+                Dim doc As New XMLDoc
                 Dim key As String = Nothing
                 For Each line In IO.File.ReadAllLines(file)
                     If line.Trim() = "" OrElse line.TrimStart().StartsWith("#") Then Continue For

@@ -133,9 +133,7 @@ Public Class DefinitionFileTests
 
     <Fact>
     Public Sub ExportWritesTheTableAndImportReadsItIntoTheDatabase()
-        Using host As New HostFixture()
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
+        Using host = HostFixture.Coloured()
             Dim file = IO.Path.Combine(host.Folder, "farben.xml")
             host.OnDialog = Sub(f) ChooseFile(f, file)
             host.Plugin.cmdExportDefinition.PerformClick()

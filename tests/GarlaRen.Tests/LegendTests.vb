@@ -10,10 +10,8 @@ Public Class LegendTests
 
     ''' <summary>Colours by Raum/Nutzung and sums Thema RAUM_NTTO_FLAECHE/FLAECHE.</summary>
     Private Shared Function ColouredAndSummed(Optional prepare As Action(Of HostFixture) = Nothing) As HostFixture
-        Dim host As New HostFixture()
+        Dim host = HostFixture.Coloured()
         prepare?.Invoke(host)
-        host.Choose("Raum", "Nutzung")
-        host.Plugin.spbAddCond.PerformClick()
         host.Choose("Thema RAUM_NTTO_FLAECHE", "FLAECHE")
         host.Plugin.cmdAddSum.PerformClick()
         Return host
@@ -78,9 +76,7 @@ Public Class LegendTests
 
     <Fact>
     Public Sub StandardSumTakesTheAreaWhateverIsChosen()
-        Using host As New HostFixture()
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
+        Using host = HostFixture.Coloured()
             host.Plugin.chkStandardSum.Checked = True
             host.Plugin.cmdAddSum.PerformClick()
             Assert.Equal("Thema RAUM_NTTO_FLAECHE;FLAECHE", host.Plugin.lstSum.Items(0).Tag)

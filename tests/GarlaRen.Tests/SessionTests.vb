@@ -41,10 +41,8 @@ Public Class SessionTests
 
     <Fact>
     Public Sub OptionsAndLegendKeysApplyAndOwnEchoesAreSkipped()
-        Using host As New HostFixture()
+        Using host = HostFixture.Coloured()
             Dim legend = Function() HostFixture.Field(Of Legend)(host.Plugin, "m_Legend")
-            host.Choose("Raum", "Nutzung")
-            host.Plugin.spbAddCond.PerformClick()
             SessionService.Set(PropertyColoring.ProvidedName, "PropertyColor_SetColoringOnOff", "False")
             Assert.True(host.Plugin.chkColorUp.Checked)
             SessionService.Set("Other", "PropertyColor_SetColoringOnOff", "False")
