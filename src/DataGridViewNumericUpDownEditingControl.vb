@@ -68,7 +68,7 @@ Public Class DataGridViewNumericUpDownEditingControl
         End Get
     End Property
     Public Function GetEditingControlFormattedValue(ByVal context As DataGridViewDataErrorContexts) As Object Implements IDataGridViewEditingControl.GetEditingControlFormattedValue
-        Return Nothing
+        Return Me.Value.ToString()
     End Function
     Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements IDataGridViewEditingControl.PrepareEditingControlForEdit
         ' No preparation needs to be done.

@@ -281,10 +281,12 @@ Namespace TORTERIO.TORTERIO2DEngine
                 Next
             End Sub
 
-            ''' <summary>Draws the objects into bounds, then each overlay in order for each pass; an overlay's exception is logged.</summary>
+            ''' <summary>Draws each overlay in order for the PreparingData pass, then the objects into bounds, then the overlays for
+            ''' the Drawing pass; an overlay's exception is logged.</summary>
             Public Sub Draw(g As Graphics, bounds As Rectangle, ParamArray passes As OverlayDrawModeEnum())
                 SetBounds(bounds)
                 g.SmoothingMode = SmoothingMode.AntiAlias
+                DrawOverlays(g, passes.Where(Function(p) p = OverlayDrawModeEnum.PreparingData))
                 For Each o As ISHGBase In GraphObjects
                     If TypeOf o Is ISHGPolyLine Then
                         g.DrawPolygon(Pens.Black, TransformPoints(DirectCast(o, ISHGPolyLine).Points))
@@ -299,6 +301,9 @@ Namespace TORTERIO.TORTERIO2DEngine
                     Dim pos = TransformPoint(center)
                     g.DrawString(o.Name, SystemFonts.DefaultFont, Brushes.Black, pos.X - 20, pos.Y + 4)
                 Next
+                DrawOverlays(g, passes.Where(Function(p) p = OverlayDrawModeEnum.Drawing))
+            End Sub
+            Private Sub DrawOverlays(g As Graphics, passes As IEnumerable(Of OverlayDrawModeEnum))
                 For Each name In OverlayNames
                     For Each pass In passes
                         Try

@@ -69,7 +69,8 @@ Public Class GridTests
             Assert.Equal(255D, editor.Maximum)
             Assert.Equal(160D, editor.Value)
             editor.Value = 99
-            grid.EndEdit()
+            Assert.True(grid.EndEdit())
+            Assert.False(grid.IsCurrentCellInEditMode)
             Assert.Equal(CByte(99), host.ColorTable().Select("PropertyValue = 'Flur'").Single()("Alpha"))
         End Using
     End Sub

@@ -67,11 +67,11 @@ Public Class HostCallTests
         End Using
     End Sub
 
-    ''' <summary>Prints the drawing into a preview page and returns the colour inside R101.</summary>
-    Private Shared Function PrintedRoom(host As HostFixture) As Color
+    ''' <summary>Prints the drawing into a preview page and returns the colour at the drawing's point x, y (1, 1: inside R101).</summary>
+    Private Shared Function PrintedRoom(host As HostFixture, Optional x As Double = 1, Optional y As Double = 1) As Color
         Dim page = host.Window.PrintPage()
         Dim doc = XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc
-        Dim p = doc.TransformPoint(New TORTERIOGeometrics.TORTERIOPoint(1, 1))
+        Dim p = doc.TransformPoint(New TORTERIOGeometrics.TORTERIOPoint(x, y))
         Return page.GetPixel(CInt(p.X), CInt(p.Y))
     End Function
 
@@ -80,6 +80,8 @@ Public Class HostCallTests
         Using host = HostFixture.Coloured()
             Assert.True(host.Plugin.chkPrintFull.Checked)
             Assert.Equal(Color.Red.ToArgb(), PrintedRoom(host).ToArgb())
+            ' The outline between R101 and R102 lies over the full-colour fill.
+            Assert.InRange(PrintedRoom(host, 10, 4).R, 0, 100)
             host.Plugin.chkPrintFull.Checked = False
             Assert.Equal(Color.FromArgb(255, 95, 95).ToArgb(), PrintedRoom(host).ToArgb())
         End Using
