@@ -61,6 +61,9 @@ Public Class FConfigLegend
 
     Private Sub FConfigLegend_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         RemoveHandler m_PluginManager.OpenDWF, AddressOf OnXMLDocChanged
+        If XMLDoc.CurrentXMLDoc IsNot Nothing AndAlso XMLDoc.CurrentXMLDoc.GraphDoc IsNot Nothing Then
+            XMLDoc.CurrentXMLDoc.GraphDoc.RemoveEventHandler("ConfigLegend")
+        End If
     End Sub
 
     Private Sub OnXMLDocChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -114,6 +117,7 @@ Public Class FConfigLegend
         chkDrawAtViewport.Checked = m_Legend.DrawAtViewport
         chkDrawHeaders.Checked = m_Legend.DrawHeaders
         chkHTML.Checked = m_Legend.DrawHTML
+        chkCount.Checked = m_Legend.DrawCount
 
         m_EnableEvents = True
     End Sub
@@ -425,6 +429,10 @@ Public Class FConfigLegend
 
         Private Shared m_HitCount As Integer = 0
         Private Shared m_TypeCache As New Dictionary(Of String, Type)
+        ' The types a saved legend holds, and the older names aliased below; a file naming any
+        ' other type is not read.
+        Private Shared ReadOnly m_AllowedTypeNames As String() = {GetType(Legend).FullName, GetType(Font).FullName, GetType(FontStyle).FullName, GetType(GraphicsUnit).FullName, GetType(TORTERIO.TORTERIOGeometrics.TORTERIOPoint).FullName,
+            "System.Drawing.ContentAlignment", "System.Collections.Specialized.NameValueCollection", "TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGPoint"}
 
         Public Sub New()
             MyBase.New()
@@ -432,6 +440,7 @@ Public Class FConfigLegend
 
         Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
             m_HitCount += 1
+            If Array.IndexOf(m_AllowedTypeNames, typeName) < 0 Then Throw New SerializationException("Typ in Legendendatei nicht erlaubt: " & typeName)
 
             'Dictionary Own Type.
             If m_TypeCache.ContainsKey(typeName) Then

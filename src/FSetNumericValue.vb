@@ -12,10 +12,10 @@ Public Class FSetNumericValue
         lblPrompt.Text = Prompt
         ' Limits are set first because both controls reject a Value outside Minimum..Maximum, so
         ' DefaultValue must lie between MinValue and MaxValue.
-        nudValue.Minimum = MinValue
-        nudValue.Maximum = MaxValue
         tbValue.Minimum = MinValue
         tbValue.Maximum = MaxValue
+        nudValue.Minimum = MinValue
+        nudValue.Maximum = MaxValue
         nudValue.Value = DefaultValue
         tbValue.Value = DefaultValue
     End Sub

@@ -257,7 +257,7 @@ Imports TORTERIO.TORTERIOGeometrics
                     'Groesse ermitteln
                     Dim tSize As Size = MeasureLegend(g, tPropDisplayName, tColumnWidths, usedColorsView)
 
-                    ' Corners are offset by 10 plus the margins; Position -1 uses PositionPoint.
+                    ' Corners are inset by 10 plus the margins; Position -1 uses PositionPoint.
                     ' Any other value leaves x and y at 0.
                     Select Case Me.Position
                         Case ContentAlignment.TopLeft
@@ -266,19 +266,19 @@ Imports TORTERIO.TORTERIOGeometrics
                             x += Me.MarginLeft
                             y += Me.MarginTop
                         Case ContentAlignment.TopRight
-                            x = CInt(10 + tPrintBorderEdgeBottomRight.X - tSize.Width)
+                            x = CInt(-10 + tPrintBorderEdgeBottomRight.X - tSize.Width)
                             y = CInt(10 + tPrintBorderEdgeTopLeft.Y)
                             x -= Me.MarginLeft
                             y += Me.MarginTop
                         Case ContentAlignment.BottomLeft
                             x = CInt(10 + tPrintBorderEdgeTopLeft.X)
-                            y = CInt(10 + tPrintBorderEdgeBottomRight.Y - tSize.Height)
+                            y = CInt(-10 + tPrintBorderEdgeBottomRight.Y - tSize.Height)
                             x += Me.MarginLeft
                             y -= Me.MarginTop
 
                         Case ContentAlignment.BottomRight
-                            x = CInt(10 + tPrintBorderEdgeBottomRight.X - tSize.Width)
-                            y = CInt(10 + tPrintBorderEdgeBottomRight.Y - tSize.Height)
+                            x = CInt(-10 + tPrintBorderEdgeBottomRight.X - tSize.Width)
+                            y = CInt(-10 + tPrintBorderEdgeBottomRight.Y - tSize.Height)
                             x -= Me.MarginLeft
                             y -= Me.MarginTop
                         Case -1
@@ -300,6 +300,8 @@ Imports TORTERIO.TORTERIOGeometrics
                         g.FillRectangle(New SolidBrush(Color.FromArgb(Me.BackColor)), x, y, tSize.Width, tSize.Height + (Me.Height * 2) + Me.Padding)
                     End If
 
+                    ' Without headers the values stay in the first column; right alignment needs its edge.
+                    tx = x + tColumnWidths.Max()
                     'Legende zeichnen
                     For Each tRowView As DataRowView In usedColorsView
                         Dim r As DataRow = tRowView.Row
@@ -369,9 +371,9 @@ Imports TORTERIO.TORTERIOGeometrics
                         tOffsetY += Me.Height + Me.Padding
                     Next
                 End If
-
-                g.Transform = tMatrix
             End If
+
+            g.Transform = tMatrix
         End If
     End Sub
 
@@ -842,6 +844,7 @@ Imports TORTERIO.TORTERIOGeometrics
                                      RectangleF.Empty,
                                      False)
             gr.Flush()
+            gr.Dispose()
             ' Disposing the recording metafile finishes writing to Strm. The stream is then
             ' rewound and read back as an image that no longer depends on hdc.
             m_MetaImage.Dispose()

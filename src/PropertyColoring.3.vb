@@ -157,11 +157,12 @@ Partial Public Class PropertyColoring
         Catch ex As Exception
             ' On failure the category list stays disabled, and m_CollectedData may stay unset.
             cmbCategory.Enabled = False
+            LogHandler.LogError(GetType(PropertyColoring), "Fehler beim laden der gesammelten Werte.", ex)
         End Try
     End Sub
 
     Private Sub LoadPropertyFromCategory()
-        If cmbCategory.SelectedValue IsNot Nothing AndAlso cmbCategory.SelectedValue <> String.Empty AndAlso cmbCategory.SelectedValue <> "Bitte wählen..." Then
+        If cmbCategory.SelectedValue IsNot Nothing AndAlso cmbCategory.SelectedValue <> String.Empty AndAlso cmbCategory.SelectedValue <> "___Choose" Then
             ' The current property is remembered so it can be reselected if the new category also
             ' offers it. A failed reselect is ignored.
             Dim propName As String = cmbProperties.SelectedValue
@@ -223,6 +224,7 @@ Partial Public Class PropertyColoring
 
             Dim newEmptyRow As DataRow = m_Properties.NewRow
             newEmptyRow("PropertyDisplayName") = "Bitte wählen..."
+            newEmptyRow("Display") = "Bitte wählen..."
             newEmptyRow("Category") = "Bitte wählen..."
             ' This value is what cmbProperties_SelectedValueChanged treats as "nothing chosen" and
             ' uses to disable the add buttons.

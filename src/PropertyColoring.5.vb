@@ -244,7 +244,7 @@ Partial Public Class PropertyColoring
 
                                         dr("Category") = didx1.Category
                                         dr("PropertyName") = didx1.Name
-                                        dr("PropertyValue") = didx1.Value
+                                        dr("PropertyValue") = If(didx1.Value, "")
                                         dr("Alpha") = (geometryColor).A
                                         dr("Red") = geometryColor.R
                                         dr("Green") = geometryColor.G

@@ -58,7 +58,7 @@ Partial Public Class PropertyColoring
 					Dim tSum = Aggregate value In TmpList Into Sum(value)
 					Dim iSum = TmpList.Count
 					'Die neue Col ist der Name des Colors
-					dr("SUM;" & tItem.Tag.ToString) = tSum.ToString.Split(New Char() {"."c})(0)
+					dr("SUM;" & tItem.Tag.ToString) = Fix(tSum).ToString("0")
 					dr("COUNT;" & tItem.Tag.ToString) = iSum
 				Next
 			Next
@@ -180,7 +180,7 @@ Partial Public Class PropertyColoring
 			ret = True
 		ElseIf Not IsDBNull(dr("PropertyValueNEqu")) AndAlso CDbl(dr("PropertyValueNEqu")) <> PropertyValue Then
 			ret = True
-		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(CDbl(dr("PropertyValueLike"))) Like CStr(PropertyValue) Then
+		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(PropertyValue) Like dr("PropertyValueLike").ToString Then
 			ret = True
 		End If
 
@@ -198,7 +198,7 @@ Partial Public Class PropertyColoring
 			ret = True
 		ElseIf Not IsDBNull(dr("PropertyValueNEqu")) AndAlso CInt(dr("PropertyValueNEqu")) <> PropertyValue Then
 			ret = True
-		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(CInt(dr("PropertyValueLike"))) Like CStr(PropertyValue) Then
+		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(PropertyValue) Like dr("PropertyValueLike").ToString Then
 			ret = True
 		End If
 
@@ -216,7 +216,7 @@ Partial Public Class PropertyColoring
 			ret = True
 		ElseIf Not IsDBNull(dr("PropertyValueNEqu")) AndAlso CBool(dr("PropertyValueNEqu")) <> PropertyValue Then
 			ret = True
-		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(CBool(dr("PropertyValueLike"))) Like CStr(PropertyValue) Then
+		ElseIf Not IsDBNull(dr("PropertyValueLike")) AndAlso CStr(PropertyValue) Like dr("PropertyValueLike").ToString Then
 			ret = True
 		End If
 

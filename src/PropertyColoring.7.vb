@@ -260,16 +260,16 @@ Partial Public Class PropertyColoring
         Try
             If m_DataSource IsNot Nothing Then
                 DBLayer.SaveColorTable(m_DataSource, m_ColorTable)
+                ' The table is reloaded after saving so it holds what the database returns.
+                ' Without a data source nothing is saved and the table keeps its rows.
+                m_ColorTable.Rows.Clear()
+                m_ColorTable.AcceptChanges()
+                DBLayer.LoadColorTable(m_DataSource, m_ColorTable)
+                ' Marks the loaded rows as unchanged.
+                m_ColorTable.AcceptChanges()
+                MsgBox("Farbtabelle erfolgreich gespeichert!", MsgBoxStyle.Information, "")
+                cmdRefresh.PerformClick()
             End If
-            ' The table is reloaded after saving so it holds what the database returns. The reload
-            ' runs even when no data source is set.
-            m_ColorTable.Rows.Clear()
-            m_ColorTable.AcceptChanges()
-            DBLayer.LoadColorTable(m_DataSource, m_ColorTable)
-            ' Marks the loaded rows as unchanged.
-            m_ColorTable.AcceptChanges()
-            MsgBox("Farbtabelle erfolgreich gespeichert!", MsgBoxStyle.Information, "")
-            cmdRefresh.PerformClick()
         Catch ex As Exception
             MsgBox("Fehler beim Speichern der Farbtabelle!" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "")
         End Try

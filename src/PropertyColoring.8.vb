@@ -41,7 +41,7 @@ Partial Public Class PropertyColoring
                         Else
                             For Each pValue As PropertyValue In m_CollectedData(grObj.RKVId).Values
                                 If Not recentProps.ContainsKey(pValue.Name) OrElse recentProps(pValue.Name).Value = String.Empty Then
-                                    newList.Add(pValue.Name, pValue)
+                                    newList(pValue.Name) = pValue
                                 End If
                             Next
                         End If
@@ -466,7 +466,12 @@ Partial Public Class PropertyColoring
                         End If
                         jFor += 1
                     Loop
-                    If Pa <> Pos Then Continue For
+                    If Pa <> Pos Then
+                        ' The next search starts behind this number.
+                        Pe = CInt(Next0 + jFor + 1)
+                        Next0 = 9999999L
+                        Continue For
+                    End If
                     Dim ValTemp As String = ValStr.Substring(CInt(Next0), jFor)
                     ' With a comma present, dots count as thousands separators and the comma as
                     ' the decimal mark: "1.234,5" becomes "1234.5". Without a comma a dot stays

@@ -195,6 +195,7 @@ Partial Class PropertyColoring
         DataGridViewCellStyle1.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle1.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgColor.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle1
         Me.dgColor.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dgColor.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colCategory, Me.colProperty, Me.colPropertyValue, Me.colPropNEqu, Me.colPropGT, Me.colPropLT, Me.colPropLike, Me.colOperatorSort, Me.colColor, Me.colAlpha, Me.colAlpha1, Me.colRed, Me.colGreen, Me.colBlue, Me.colRed1, Me.colGreen1, Me.colBlue1, Me.colHatchStyle, Me.colEnabled, Me.colFromDatabase})
         Me.dgColor.ContextMenuStrip = Me.cmnuDG
@@ -205,9 +206,10 @@ Partial Class PropertyColoring
         DataGridViewCellStyle2.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle2.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.dgColor.DefaultCellStyle = DataGridViewCellStyle2
         Me.hlp.SetHelpKeyword(Me.dgColor, "ms-its:hilfesystem.chm::/Eigenschaften_Färbung.chm::/eigenschaftenfaerbung.htm#E" & _
         "igenschaftenfaerbungBeschreibung")
-        Me.hlp.SetHelpNavigator(Me.dgColor, System.Windows.Forms.HelpNavigator.Index)
+        Me.hlp.SetHelpNavigator(Me.dgColor, System.Windows.Forms.HelpNavigator.Topic)
         Me.dgColor.Location = New System.Drawing.Point(0, 0)
         Me.dgColor.Name = "dgColor"
         DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -217,6 +219,7 @@ Partial Class PropertyColoring
         DataGridViewCellStyle3.SelectionBackColor = System.Drawing.SystemColors.Highlight
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.dgColor.RowHeadersDefaultCellStyle = DataGridViewCellStyle3
         Me.dgColor.RowHeadersWidth = 20
         Me.hlp.SetShowHelp(Me.dgColor, True)
         Me.dgColor.Size = New System.Drawing.Size(335, 220)

@@ -275,6 +275,9 @@ Namespace TORTERIO.TORTERIO2DEngine
             Public Sub AddEventHandler(name As String, handler As MouseActionHandler)
                 m_MouseHandlers(name) = handler
             End Sub
+            Public Sub RemoveEventHandler(name As String)
+                m_MouseHandlers.Remove(name)
+            End Sub
             Public Sub RaiseMouseAction(action As EngineMouseEventArgs.MouseAction, x As Single, y As Single)
                 For Each h In m_MouseHandlers.Values.ToList()
                     h(Me, New EngineMouseEventArgs With {.Action = action, .X = x, .Y = y})

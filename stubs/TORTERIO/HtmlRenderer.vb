@@ -64,9 +64,6 @@ Namespace TORTERIO.HTML
         End Function
 
         Public Shared Sub Render(g As Graphics, html As String, rect As RectangleF, clip As Boolean)
-            ' Under libgdiplus a Graphics that is finalized after the Metafile it draws into was disposed
-            ' crashes the process; the legend disposes its metafile first, so this Graphics is never finalized.
-            GC.SuppressFinalize(g)
             Dim rows = Parse(g, html)
             Dim widths = ColumnWidths(rows)
             Dim y = rect.Top

@@ -45,6 +45,12 @@ Public Class GridTests
             host.Answer = DialogResult.OK
             host.Plugin.mnuSetTransparency.PerformClick()
             Assert.Equal(CByte(200), office("Alpha"))
+            ' Limits outside the track bar's first range 0..10 are taken as well.
+            For Each limits In {({20, 300}), ({-20, -5})}
+                Using dialog As New FSetNumericValue("Wert:", "Wert...", limits(0) + 5, limits(0), limits(1))
+                    Assert.Equal(CDec(limits(0) + 5), HostFixture.AllControls(dialog).OfType(Of NumericUpDown).Single().Value)
+                End Using
+            Next
 
             host.OnDialog = Sub(f) HostFixture.AllControls(f).OfType(Of ComboBox).Single().SelectedValue = 102
             host.Plugin.mnuSetHatchStyle.PerformClick()
@@ -92,6 +98,8 @@ Public Class GridTests
             Assert.Equal(6, p.dgColor.RowCount)
             Assert.True(p.colCategory.Visible)
 
+            Dim data = DirectCast(host.Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, TORTERIO.PropertyValue)))
+            data("R106")("Nutzung").Value = Nothing
             p.chkShowEmpties.Checked = True
             Assert.Single(host.ColorTable().Select("PropertyValue = ''"))
             p.chkShowEmpties.Checked = False
@@ -99,6 +107,17 @@ Public Class GridTests
 
             p.chkRemFields.Checked = True
             Assert.True(p.colPropLike.Visible AndAlso p.colRed1.Visible AndAlso p.colOperatorSort.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UsedColoursFillAnEmptyValueUnderTheNameFromTheId()
+        Using host = HostFixture.Coloured()
+            Dim data = DirectCast(host.Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, TORTERIO.PropertyValue)))
+            data("Raum 101") = New Dictionary(Of String, TORTERIO.PropertyValue) From {{"Nutzung", New TORTERIO.PropertyValue("Nutzung", "", "Nutzung", "Raum", "Raum", "System.String")}}
+            host.Plugin.cmdRefresh.PerformClick()
+            Assert.Equal(4, host.Plugin.dgColor.RowCount)
+            Assert.Empty(host.Dialogs)
         End Using
     End Sub
 
@@ -117,6 +136,11 @@ Public Class GridTests
             host.DataSource.ExcecuteNonQuery("DELETE FROM T_FM_PROPERTYCOLOR WHERE PropertyValue = 'Flur'")
             host.Answer = DialogResult.No
             host.Plugin.cmdReload.PerformClick()
+            Assert.Equal(4, host.ColorTable().Rows.Count)
+
+            ' Without a project database nothing is saved and the table keeps its rows.
+            GetType(PropertyColoring).GetField("m_DataSource", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host.Plugin, Nothing)
+            host.Plugin.cmdSave.PerformClick()
             Assert.Equal(4, host.ColorTable().Rows.Count)
         End Using
     End Sub

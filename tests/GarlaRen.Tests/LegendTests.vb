@@ -95,6 +95,13 @@ Public Class LegendTests
             ' The first entry (Besprechung, yellow, in full colours) sits below the header.
             Assert.Equal(Color.FromArgb(255, 255, 0).ToArgb(), shot.GetPixel(21, 39).ToArgb())
 
+            ' Without headers, right aligned: the swatches stay inside the legend.
+            Click(dialog.chkDrawHeaders)
+            dialog.cmbFontAlign.SelectedIndex = 1
+            shot = host.Screenshot()
+            Dim yellow = Enumerable.Range(0, 150 * 120).Count(Function(i) shot.GetPixel(i Mod 150, i \ 150).ToArgb() = Color.FromArgb(255, 255, 0).ToArgb())
+            Assert.True(yellow > 50, "swatch drawn")
+
             dialog.cmbPosition.SelectedIndex = 3
             shot = host.Screenshot()
             Assert.Equal(0, Drawn(shot, topLeft))
@@ -144,8 +151,39 @@ Public Class LegendTests
             Assert.False(IO.File.Exists(file))
 
             dialog.Close()
+            Dim point = legend.PositionPoint
+            HostFixture.Invoke(host.Window.View, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0))
+            Assert.Same(point, legend.PositionPoint)
             Assert.Equal(40, SessionService.Values("PropertyColor_Legend_Width"))
             Assert.Equal(-1, SessionService.Values("PropertyColor_Legend_Position"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALegendFileHoldingOtherTypesIsNotRead()
+        Using host As New HostFixture()
+            Directory.CreateDirectory(Path.Combine(host.Folder, "ColorTable"))
+            Using fs As New FileStream(Path.Combine(host.Folder, "ColorTable", "Tabelle.legend"), FileMode.Create)
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                formatter.Serialize(fs, New DataTable("Farben"))
+            End Using
+            LogHandler.Entries.Clear()
+            Dim dialog = OpenLegendDialog(host)
+            dialog.cmbConfig.SelectedIndex = 0
+            Assert.Contains(LogHandler.Entries, Function(e) e.Contains("nicht erlaubt: System.Data.DataTable"))
+            dialog.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALegendWithNothingSelectedLeavesTheDrawingsTransform()
+        Using host = HostFixture.Coloured()
+            Dim used As New Dictionary(Of String, DataRow) From {{"Raum-Nutzung-Büro", host.ColorTable().Rows(0)}}
+            Using bmp As New Bitmap(10, 10), g = Graphics.FromImage(bmp)
+                g.TranslateTransform(5, 7)
+                Legend.GetDefaultLegend().DrawLegend(g, used, host.ColorTable(), New DataTable(), New Specialized.StringCollection(), New Specialized.StringCollection(), True)
+                Assert.Equal({5.0F, 7.0F}, {g.Transform.OffsetX, g.Transform.OffsetY})
+            End Using
         End Using
     End Sub
 
