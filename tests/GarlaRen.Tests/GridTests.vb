@@ -98,8 +98,7 @@ Public Class GridTests
             Assert.Equal(6, p.dgColor.RowCount)
             Assert.True(p.colCategory.Visible)
 
-            Dim data = DirectCast(host.Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, TORTERIO.PropertyValue)))
-            data("R106")("Nutzung").Value = Nothing
+            host.CollectedData()("R106")("Nutzung").Value = Nothing
             p.chkShowEmpties.Checked = True
             Assert.Single(host.ColorTable().Select("PropertyValue = ''"))
             p.chkShowEmpties.Checked = False
@@ -113,8 +112,7 @@ Public Class GridTests
     <Fact>
     Public Sub UsedColoursFillAnEmptyValueUnderTheNameFromTheId()
         Using host = HostFixture.Coloured()
-            Dim data = DirectCast(host.Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, TORTERIO.PropertyValue)))
-            data("Raum 101") = New Dictionary(Of String, TORTERIO.PropertyValue) From {{"Nutzung", New TORTERIO.PropertyValue("Nutzung", "", "Nutzung", "Raum", "Raum", "System.String")}}
+            host.CollectedData()("Raum 101") = New Dictionary(Of String, TORTERIO.PropertyValue) From {{"Nutzung", New TORTERIO.PropertyValue("Nutzung", "", "Nutzung", "Raum", "Raum", "System.String")}}
             host.Plugin.cmdRefresh.PerformClick()
             Assert.Equal(4, host.Plugin.dgColor.RowCount)
             Assert.Empty(host.Dialogs)

@@ -111,6 +111,11 @@ Friend Class HostFixture
         Return Point.Round(p)
     End Function
 
+    ''' <summary>The values the data collector gathered for the open drawing; the plug-in reads this same dictionary.</summary>
+    Public Function CollectedData() As Dictionary(Of String, Dictionary(Of String, PropertyValue))
+        Return DirectCast(Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, PropertyValue)))
+    End Function
+
     Public Function ColorTable() As DataTable
         Return Field(Of DataTable)(Plugin, "m_ColorTable")
     End Function

@@ -61,8 +61,7 @@ Public Class LegendTests
     <Fact>
     Public Sub OnlyFilledDoubleValuesAreSummed()
         Dim emptyArea = Sub(h As HostFixture)
-                            Dim data = DirectCast(h.Manager.QueryInformation("CollectedData", "GarlaRen.LROOEDataCollector", "test"), Dictionary(Of String, Dictionary(Of String, PropertyValue)))
-                            data("R102")("FLAECHE").Value = Nothing
+                            h.CollectedData()("R102")("FLAECHE").Value = Nothing
                         End Sub
         Using host = ColouredAndSummed(emptyArea)
             Assert.Equal("80", Row(host, "Büro")(AreaSum))
