@@ -46,7 +46,7 @@ Partial Public Class PropertyColoring
                 lstCond.Items(0).Selected = True
             End If
 
-            SetColorPropertySeessionValue()
+            SetColorPropertySessionValue()
         Catch ex As Exception
             MsgBox("Fehler beim Entfernen der Eigenschaft!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Eigenschaft entfernen...")
         End Try
@@ -86,14 +86,14 @@ Partial Public Class PropertyColoring
                 lstSum.Items(0).Selected = True
             End If
 
-            SetColorSumPropertySeessionValue()
+            SetColorSumPropertySessionValue()
 
         Catch ex As Exception
             MsgBox("Fehler beim Entfernen der Eigenschaft!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Eigenschaft entfernen...")
         End Try
     End Sub
 
-    Private Sub SetColorPropertySeessionValue()
+    Private Sub SetColorPropertySessionValue()
         SessionService.Set(ProvidedName, "PropertyColor_SetColorProperty", Nothing)
         Dim sColorProperty = ""
         ' Stored as the tags joined by "||". For example, two conditions give "A;x||B;y", and an
@@ -106,7 +106,7 @@ Partial Public Class PropertyColoring
         SessionService.Set(ProvidedName, "PropertyColor_SetColorProperty", sColorProperty)
     End Sub
 
-    Private Sub SetColorSumPropertySeessionValue()
+    Private Sub SetColorSumPropertySessionValue()
         SessionService.Set(ProvidedName, "PropertyColor_SetSumProperty", Nothing)
         Dim sColorProperty = ""
         For Each itemTag In lstSum.Items
@@ -139,7 +139,7 @@ Partial Public Class PropertyColoring
                 .SubItems.Add(DirectCast(cmbProperties.SelectedItem, DataRowView)("PropertyDisplayName"))
                 .Tag = cmbCategory.SelectedValue & ";" & cmbProperties.SelectedValue
             End With
-            SetColorPropertySeessionValue()
+            SetColorPropertySessionValue()
         End If
         ' This runs even when the property was already listed, so adding it again re-applies the
         ' colors.
@@ -177,7 +177,7 @@ Partial Public Class PropertyColoring
         PlugInManager.RefreshDWFView()
         ' Unlike the button handler, the session value is written on every click, not only when a
         ' condition was added.
-        SetColorPropertySeessionValue()
+        SetColorPropertySessionValue()
     End Sub
 
     Private Sub cmdAddSum_Click(sender As System.Object, e As System.EventArgs) Handles cmdAddSum.Click
@@ -210,7 +210,7 @@ Partial Public Class PropertyColoring
         BuildPropertyColors(True, -2, "")
         chkLegend.Checked = True
         PlugInManager.RefreshDWFView()
-        SetColorSumPropertySeessionValue()
+        SetColorSumPropertySessionValue()
     End Sub
 
     Private Function IsHatchExisting(ByVal HatchStyle As Integer) As Boolean

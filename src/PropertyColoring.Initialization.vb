@@ -77,7 +77,7 @@ Partial Class PropertyColoring
             m_DataSource = TORTERIO.XMLStructure.XMLProject.ActiveProject.DefaultDataSource
         End If
 
-        BuildColorTableShema()
+        BuildColorTableSchema()
         dgColor.AutoGenerateColumns = False
         Dim alpha As Integer = 160
         m_ColorsDef.Add(Color.FromArgb(alpha, Color.Red))

@@ -276,14 +276,14 @@ Partial Public Class PropertyColoring
 #Region "cmnuDG"
 
     Private Sub mnuSetActive_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSetActive.Click
-        SetAtiveStatus(True)
+        SetActiveStatus(True)
         ' Commits and redraws so a cell in edit mode shows the new value.
         dgColor.EndEdit()
         dgColor.RefreshEdit()
     End Sub
 
     Private Sub mnuSetInactive_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSetInactive.Click
-        SetAtiveStatus(False)
+        SetActiveStatus(False)
         dgColor.EndEdit()
         dgColor.RefreshEdit()
     End Sub
@@ -291,7 +291,7 @@ Partial Public Class PropertyColoring
     ''' <summary>
     ''' Each selected cell sets its whole row, so several cells in one row write the same value.
     ''' </summary>
-    Private Sub SetAtiveStatus(ByVal Active As Boolean)
+    Private Sub SetActiveStatus(ByVal Active As Boolean)
         For Each dgC As DataGridViewCell In dgColor.SelectedCells
             dgColor.Rows(dgC.RowIndex).Cells(colEnabled.Name).Value = Active
         Next

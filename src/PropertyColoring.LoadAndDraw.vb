@@ -89,7 +89,7 @@ Partial Public Class PropertyColoring
         Next
     End Sub
 
-    Private Sub BuildColorTableShema()
+    Private Sub BuildColorTableSchema()
 
         m_ColorTable.Columns.Add("Category", GetType(String))
         m_ColorTable.Columns.Add("PropertyName", GetType(String))

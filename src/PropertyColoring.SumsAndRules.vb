@@ -29,7 +29,7 @@ Partial Public Class PropertyColoring
 			For Each dr As DataRow In m_ColorTable.Rows
 				'Get all Categories and Properties and get the Graphobjects
 				Dim GPs = (From tName In m_CollectedData.Keys.ToList
-						   Where GetCategoriCongategoryAndPropertyName(tName, dr) = True
+						   Where GetCategoryAndPropertyName(tName, dr) = True
 						   Select GetGPFromKey(tName)).ToList
 				Dim GPs2 = (From tGP As ISHGBase In AllDocs.GraphObjects
 							Select tGP
@@ -76,7 +76,7 @@ Partial Public Class PropertyColoring
 	''' Whether the values collected under Key hold the row's category and property with a value that
 	''' this colour row stands for.
 	''' </summary>
-	Private Function GetCategoriCongategoryAndPropertyName(ByVal Key As String, ByVal dr As DataRow) As Boolean
+	Private Function GetCategoryAndPropertyName(ByVal Key As String, ByVal dr As DataRow) As Boolean
 		If Not m_CollectedData.ContainsKey(Key) OrElse Not m_CollectedData(Key).ContainsKey(dr("PropertyName").ToString) Then Return False
 		Dim pv As TORTERIO.PropertyValue = m_CollectedData(Key)(dr("PropertyName").ToString)
 		Return pv.Category = dr("Category").ToString AndAlso GetColorFromColorTable(pv.Category, pv.Name, CStr(pv.Value), pv.DataType) Is dr
@@ -86,7 +86,7 @@ Partial Public Class PropertyColoring
 	''' Same test for a drawing object, through its key.
 	''' </summary>
 	Private Function GetGPCategoryAndPropertyName(ByVal GP As ISHGBase, ByVal dr As DataRow) As Boolean
-		Return GetCategoriCongategoryAndPropertyName(If(GP.RKVId <> String.Empty, GP.RKVId, GP.Name), dr)
+		Return GetCategoryAndPropertyName(If(GP.RKVId <> String.Empty, GP.RKVId, GP.Name), dr)
 	End Function
 
 	''' <summary>
@@ -331,7 +331,7 @@ Partial Public Class PropertyColoring
 
 			PlugInManager.RefreshDWFView()
 
-			SetColorPropertySeessionValue()
+			SetColorPropertySessionValue()
 		Catch ex As Exception
 			MsgBox("Fehler beim Entfernen der Eigenschaft!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Eigenschaft entfernen...")
 		End Try
@@ -362,7 +362,7 @@ Partial Public Class PropertyColoring
 
 			PlugInManager.RefreshDWFView()
 
-			SetColorSumPropertySeessionValue()
+			SetColorSumPropertySessionValue()
 		Catch ex As Exception
 			MsgBox("Fehler beim Entfernen der Eigenschaft!" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Eigenschaft entfernen...")
 		End Try
