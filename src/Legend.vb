@@ -105,7 +105,7 @@ Imports TORTERIO.TORTERIOGeometrics
         ' One pixel larger than the swatch because DrawRectangle at Width x Height covers pixels
         ' 0..Width and 0..Height.
         Dim tBitmap As Bitmap = New Bitmap(CInt(Width) + 1, CInt(Height) + 1)
-        Dim H As Graphics = Graphics.FromImage(tBitmap)
+        Dim tGraphics As Graphics = Graphics.FromImage(tBitmap)
         Dim SBrush As Brush = New SolidBrush(Color.Transparent)
         ' Hatch -1 or above 100 uses a solid brush, below 100 a hatch over transparent white.
         ' Hatch 100 matches neither branch and keeps the transparent brush.
@@ -117,10 +117,10 @@ Imports TORTERIO.TORTERIOGeometrics
         ' Below 100, including -1, the swatch is filled and framed in black. Values from 100 up
         ' draw only a frame in the brush.
         If CInt(Hatch) < 100 Then
-            H.FillRectangle(SBrush, 0, 0, CInt(Width), CInt(Height))
-            H.DrawRectangle(System.Drawing.Pens.Black, 0, 0, CInt(Width), CInt(Height))
+            tGraphics.FillRectangle(SBrush, 0, 0, CInt(Width), CInt(Height))
+            tGraphics.DrawRectangle(System.Drawing.Pens.Black, 0, 0, CInt(Width), CInt(Height))
         Else
-            H.DrawRectangle(New System.Drawing.Pen(SBrush), 0, 0, CInt(Width), CInt(Height))
+            tGraphics.DrawRectangle(New System.Drawing.Pen(SBrush), 0, 0, CInt(Width), CInt(Height))
         End If
         Return tBitmap
     End Function
@@ -746,12 +746,12 @@ Imports TORTERIO.TORTERIOGeometrics
 
                     ' dv.Table is the copy holding only enabled rows, here reordered by
                     ' PropertyValue. Quotes in the header are doubled for the filter expression.
-                    Dim tACTIVEROWs = dv.Table.Select("Category + ' - ' + PropertyName = '" & hdr.Replace("'", "''") & "'", "PropertyValue")
+                    Dim tActiveRows = dv.Table.Select("Category + ' - ' + PropertyName = '" & hdr.Replace("'", "''") & "'", "PropertyValue")
 
-                    If cr < tACTIVEROWs.Length Then
+                    If cr < tActiveRows.Length Then
                         loopnewRow = False
 
-                        Dim r = tACTIVEROWs(cr)
+                        Dim r = tActiveRows(cr)
 
                         If Me.TextAlign = ContentAlignment.TopRight Then
                             newrow += "<td align=""right"" style=""font:" & tFontArial.Size.ToString.Replace(",", ".") & "pt " & tFontArial.Name & """>" & vbCrLf

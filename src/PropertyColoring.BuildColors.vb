@@ -73,23 +73,18 @@ Partial Public Class PropertyColoring
 
                     For Each key In m_CollectedData.Keys.ToList
 
-                        If m_CollectedData(key).ContainsKey("RKVId") Then
-                            Dim rkvId = m_CollectedData(key).Item("RKVId").Value
-                        End If
-
-
-                        For Each Property1 In m_CollectedData(key).Keys.ToList
-                            Dim didx1 As PropertyValue = m_CollectedData(key).Item(Property1)
+                        For Each propName In m_CollectedData(key).Keys.ToList
+                            Dim propValue As PropertyValue = m_CollectedData(key).Item(propName)
 
                             ' Only properties in both a selected category and a selected property
                             ' name get a legend row.
-                            If m_SelectedCategories.Contains(didx1.Category) AndAlso m_SelectedProperties.Contains(didx1.Name) Then
+                            If m_SelectedCategories.Contains(propValue.Category) AndAlso m_SelectedProperties.Contains(propValue.Name) Then
                                 ' Empty values take part only while empties are shown.
-                                If (didx1.Value IsNot Nothing AndAlso didx1.Value.ToString <> String.Empty) OrElse chkShowEmpties.Checked Then
+                                If (propValue.Value IsNot Nothing AndAlso propValue.Value.ToString <> String.Empty) OrElse chkShowEmpties.Checked Then
 
                                     ' An existing legend row keeps its color; a new color is
                                     ' chosen only when the value has no row yet.
-                                    Dim dr As DataRow = Me.GetColorFromColorTable(didx1.Category, didx1.Name, CStr(didx1.Value), didx1.DataType)
+                                    Dim dr As DataRow = Me.GetColorFromColorTable(propValue.Category, propValue.Name, CStr(propValue.Value), propValue.DataType)
 
                                     If dr Is Nothing Then
                                         Dim elems As Dictionary(Of Color, Double) = New Dictionary(Of Color, Double)
@@ -182,7 +177,7 @@ Partial Public Class PropertyColoring
                                         Dim maxvalue As Double = 0.0
                                         ' Cloned so removing used colors leaves the default list
                                         ' itself unchanged.
-                                        Dim GewerkColors2 As ArrayList = CType(m_ColorsDef.Clone, ArrayList)
+                                        Dim FreeGewerkColors As ArrayList = CType(m_ColorsDef.Clone, ArrayList)
 
 
 
@@ -194,7 +189,7 @@ Partial Public Class PropertyColoring
                                             ' Any default color already covering some area is no
                                             ' longer free.
                                             For Each elem In (From Color In arealist Select Color Where Not Color.Area = 0).ToList
-                                                GewerkColors2.Remove(elem.Color)
+                                                FreeGewerkColors.Remove(elem.Color)
                                             Next
 
                                         End If
@@ -203,7 +198,7 @@ Partial Public Class PropertyColoring
                                         Dim countlist = (From clr In elemsz.Keys Select Color = clr, Count = elemsz.Item(clr)).ToList
                                         Dim minvaluez As Integer = 0
                                         Dim maxvaluez As Integer = 0
-                                        GewerkColors2 = CType(GewerkColors2.Clone, ArrayList)
+                                        FreeGewerkColors = CType(FreeGewerkColors.Clone, ArrayList)
 
                                         If countlist.Count > 0 Then
 
@@ -213,7 +208,7 @@ Partial Public Class PropertyColoring
                                             ' Any default color already used by a symbol is no
                                             ' longer free.
                                             For Each elem In (From Color In countlist Select Color Where Not Color.Count = 0).ToList
-                                                GewerkColors2.Remove(elem.Color)
+                                                FreeGewerkColors.Remove(elem.Color)
                                             Next
 
                                         End If
@@ -223,14 +218,14 @@ Partial Public Class PropertyColoring
 
                                         ' Apply defined property color or apply color from default gewerk color list if color of
                                         ' property is not set
-                                        If (didx1.Color <> Color.Empty AndAlso didx1.Color.ToArgb() <> 0) Then
-                                            geometryColor = didx1.Color
+                                        If (propValue.Color <> Color.Empty AndAlso propValue.Color.ToArgb() <> 0) Then
+                                            geometryColor = propValue.Color
 
                                         Else
                                             ' The first default color still unused in the drawing
                                             ' is preferred.
-                                            If (GewerkColors2.Count > 0) Then
-                                                geometryColor = CType(GewerkColors2(0), Color)
+                                            If (FreeGewerkColors.Count > 0) Then
+                                                geometryColor = CType(FreeGewerkColors(0), Color)
                                             Else
                                                 ' With every default color taken, colors repeat by
                                                 ' the count of rows made in this pass; for example,
@@ -242,9 +237,9 @@ Partial Public Class PropertyColoring
 
                                         dr = m_ColorTable.NewRow
 
-                                        dr("Category") = didx1.Category
-                                        dr("PropertyName") = didx1.Name
-                                        dr("PropertyValue") = If(didx1.Value, "")
+                                        dr("Category") = propValue.Category
+                                        dr("PropertyName") = propValue.Name
+                                        dr("PropertyValue") = If(propValue.Value, "")
                                         dr("Alpha") = (geometryColor).A
                                         dr("Red") = geometryColor.R
                                         dr("Green") = geometryColor.G
@@ -268,28 +263,28 @@ Partial Public Class PropertyColoring
                                     If (Hatch > -2 AndAlso PropertyName <> String.Empty) AndAlso dr("PropertyName") = PropertyName Then dr("Hatch") = Hatch
 
                                     ' Apply color or color table to Property object
-                                    didx1.Color = Color.FromArgb(CInt(dr("Alpha")), CInt(dr("Red")), CInt(dr("Green")),
+                                    propValue.Color = Color.FromArgb(CInt(dr("Alpha")), CInt(dr("Red")), CInt(dr("Green")),
                                                 CInt(dr("Blue")))
 
                                     ' The table row is the source of truth; property objects are
                                     ' overwritten from it on each rebuild.
-                                    didx1.HatchStyle = CInt(dr("Hatch"))
+                                    propValue.HatchStyle = CInt(dr("Hatch"))
 
                                     ' A missing Enabled flag is stored as True in the row itself,
                                     ' so later reads see a value.
                                     If IsDBNull(dr("Enabled")) Then dr("Enabled") = True
-                                    didx1.Enabled = CBool(dr("Enabled"))
+                                    propValue.Enabled = CBool(dr("Enabled"))
                                 End If
 
                                 ' Properties handled above keep their color; all others fall
                                 ' through and become transparent.
-                                If (didx1.Value IsNot Nothing AndAlso didx1.Value.ToString <> String.Empty) OrElse chkShowEmpties.Checked = True Then
+                                If (propValue.Value IsNot Nothing AndAlso propValue.Value.ToString <> String.Empty) OrElse chkShowEmpties.Checked = True Then
                                     Continue For
                                 End If
                             End If
                             ' Transparent leaves the property uncolored and keeps it out of the
                             ' totals on the next pass.
-                            didx1.Color = Color.FromArgb(0, 0, 0, 0)
+                            propValue.Color = Color.FromArgb(0, 0, 0, 0)
                         Next
 
                     Next
@@ -297,9 +292,9 @@ Partial Public Class PropertyColoring
                     If chkShowEmpties.Checked = False Then
                         ' Rows for empty values are dropped when empties are hidden, including
                         ' rows made in an earlier pass.
-                        Dim emtyvalue() As DataRow = m_ColorTable.Select("PropertyValue=''")
+                        Dim emptyValueRows() As DataRow = m_ColorTable.Select("PropertyValue=''")
 
-                        For Each removerow As DataRow In emtyvalue
+                        For Each removerow As DataRow In emptyValueRows
                             m_ColorTable.Rows.Remove(removerow)
                         Next
                         m_ColorTable.AcceptChanges()
@@ -355,7 +350,7 @@ Partial Public Class PropertyColoring
                                     newquelle.Add(elem)
                                     ' Collects the distinct property values that appear among the
                                     ' used colors.
-                                    If Not newprp.ContainsKey(CStr(elem.Item("PropertyValue").ToString)) Then
+                                    If Not newprp.ContainsKey(elem.Item("PropertyValue").ToString) Then
                                         newprp.Add(elem.Item("PropertyValue").ToString, Nothing)
                                     End If
                                 End If
@@ -375,9 +370,8 @@ Partial Public Class PropertyColoring
                                 ' ModifiedCurrent filter. They stay Added until the table's
                                 ' changes are accepted again.
                                 For i As Integer = dv.Table.Rows.Count - 1 To 0 Step -1
-                                    Dim rowi As Integer = i
-                                    If Not newprp.ContainsKey(dv.Table.Rows(rowi).Item("PropertyValue").ToString) Then
-                                        dv.Table.Rows(rowi).SetAdded()
+                                    If Not newprp.ContainsKey(dv.Table.Rows(i).Item("PropertyValue").ToString) Then
+                                        dv.Table.Rows(i).SetAdded()
                                     End If
                                 Next
                                 dv.RowStateFilter = DataViewRowState.Unchanged Or DataViewRowState.ModifiedCurrent

@@ -19,7 +19,6 @@ Partial Public Class PropertyColoring
 
 #End Region
     Private Sub SetAutoSizeForControls(ParamArray controls As Object())
-        Dim on_ = True
         For Each ctrl In controls
             Select Case True
                 Case TypeOf ctrl Is DataGridView
@@ -47,7 +46,7 @@ Partial Public Class PropertyColoring
                                 For Each col In .Columns
                                     col.FillWeight = 1
                                 Next
-                            Case on_
+                            Case True
                                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
                             Case Else
                                 ' vscrollbar nothing to do
@@ -309,9 +308,9 @@ Partial Public Class PropertyColoring
             Dim isPrinting As Boolean = XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.IsPrinting
             ' During printing the overlay is drawn in only one pass. With full-opacity printing it
             ' is the PreparingData pass, otherwise the Drawing pass. On screen every call draws.
-            Dim ps As Boolean = chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.PreparingData And isPrinting
-            Dim ps_ As Boolean = Not chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.Drawing And isPrinting
-            If Not isPrinting OrElse (ps OrElse ps_) Then
+            Dim printFullPass As Boolean = chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.PreparingData And isPrinting
+            Dim printTransparentPass As Boolean = Not chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.Drawing And isPrinting
+            If Not isPrinting OrElse (printFullPass OrElse printTransparentPass) Then
                 Dim torterio2DDoc As TORTERIO.TORTERIO2DEngine.TORTERIODocuments.ISHGDocument = sender
                 For Each graphObj As TORTERIO.TORTERIO2DEngine.TORTERIOGraphObjects.ISHGBase In torterio2DDoc.GraphObjects
                     ' AndAlso binds tighter than OrElse, so an object qualifies if its non-empty
@@ -396,16 +395,16 @@ Partial Public Class PropertyColoring
                                             ' reached after the first rotation, then rotated back
                                             ' by the negative angle. This code needs exactly four
                                             ' corners in the order used here: fewer fails on
-                                            ' points(3), more fails on points2.
-                                            Dim points2() As PointF = {New PointF(points(0).X - growpix, points(0).Y + growpix), New PointF(points(1).X + growpix, points(1).Y + growpix), New PointF(points(2).X + growpix, points(2).Y - growpix), New PointF(points(3).X - growpix, points(3).Y - growpix)}
+                                            ' points(3), more fails on grownPoints.
+                                            Dim grownPoints() As PointF = {New PointF(points(0).X - growpix, points(0).Y + growpix), New PointF(points(1).X + growpix, points(1).Y + growpix), New PointF(points(2).X + growpix, points(2).Y - growpix), New PointF(points(3).X - growpix, points(3).Y - growpix)}
                                             For i = 0 To points.Length - 1
-                                                points2(i) = TORTERIO.TORTERIO2DEngine.Math.Math.RotateVector(center, TORTERIOPoint.FromPointF(points2(i)), TORTERIO.TORTERIO2DEngine.Math.Math.DegreeToRad(-CType(graphObj, TORTERIOPoint).Rotation)).ToPointF
+                                                grownPoints(i) = TORTERIO.TORTERIO2DEngine.Math.Math.RotateVector(center, TORTERIOPoint.FromPointF(grownPoints(i)), TORTERIO.TORTERIO2DEngine.Math.Math.DegreeToRad(-CType(graphObj, TORTERIOPoint).Rotation)).ToPointF
                                             Next
 
-                                            e.Graphics.FillPolygon(New SolidBrush(finalColor), points2)
+                                            e.Graphics.FillPolygon(New SolidBrush(finalColor), grownPoints)
                                             ' The 2 px pen adds about another pixel beyond the
                                             ' grown corners on each side.
-                                            e.Graphics.DrawPolygon(New Pen(finalColor, 2), points2)
+                                            e.Graphics.DrawPolygon(New Pen(finalColor, 2), grownPoints)
                                         End If
                                     End If
 
@@ -430,15 +429,15 @@ Partial Public Class PropertyColoring
 
     Private Sub LegendExtDraw(sender As Object, e As TORTERIODocuments.ExternalDrawObjectsEventArgs)
         Dim isPrinting As Boolean = XMLDocument.XMLDoc.CurrentXMLDoc.GraphDoc.IsPrinting
-        Dim ps As Boolean = chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.PreparingData And isPrinting
-        Dim ps_ As Boolean = Not chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.Drawing And isPrinting
+        Dim printFullPass As Boolean = chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.PreparingData And isPrinting
+        Dim printTransparentPass As Boolean = Not chkPrintFull.Checked And e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.Drawing And isPrinting
         ' While printing, the legend is drawn only in the Drawing pass, whatever the full-opacity
         ' setting. On screen it is drawn on every call while the legend box is checked.
         If isPrinting AndAlso e.OverlayDrawMode = TORTERIODocuments.ISHGDocument.OverlayDrawModeEnum.Drawing Then
             If chkLegend.Checked Then
                 DrawLegend(e.Graphics, isPrinting)
             End If
-        ElseIf Not (isPrinting) OrElse (ps OrElse ps_) Then
+        ElseIf Not (isPrinting) OrElse (printFullPass OrElse printTransparentPass) Then
             If Not isPrinting Then
                 If chkLegend.Checked Then
                     DrawLegend(e.Graphics, isPrinting)
