@@ -93,8 +93,8 @@ Partial Class PropertyColoring
         m_ColorsDef.Add(Color.FromArgb(alpha, Color.Turquoise))
 
 
-        cmdSave.Visible = (TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy(Me.ProvidedName).GroupLevel <= 100)
-        cmdImportOldDefinition.Visible = (TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy(Me.ProvidedName).GroupLevel <= 100)
+        cmdSave.Visible = (TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy(ProvidedName).GroupLevel <= 100)
+        cmdImportOldDefinition.Visible = (TORTERIO.PlugInLib.PlugInManager.Instance.SecurityProvider.GetInheritedSecPolicy(ProvidedName).GroupLevel <= 100)
         hlp.InitializeHelpNamespaceFromType(GetType(PropertyColoring))
 
         Dim tableHatchStyles As New DataTable

@@ -215,28 +215,28 @@ Partial Public Class PropertyColoring
 
     Private Sub OnLegendConfigClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
         m_LegendConfig = Nothing
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Width", m_Legend.Width)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Height", m_Legend.Height)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Width", m_Legend.Width)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Height", m_Legend.Height)
 
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Distance", m_Legend.Padding)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Distance_LR", m_Legend.MarginLeft)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Distance_TB", m_Legend.MarginTop)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Distance", m_Legend.Padding)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Distance_LR", m_Legend.MarginLeft)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Distance_TB", m_Legend.MarginTop)
 
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_ColumnValueCount", m_Legend.ColumnValueCount)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Position", m_Legend.Position)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Orientation", m_Legend.LegendDir)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_ColumnValueCount", m_Legend.ColumnValueCount)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Position", m_Legend.Position)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Orientation", m_Legend.LegendDir)
 
 
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Background_Color", m_Legend.BackColor)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Background_Show", m_Legend.DrawBackground)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_TextAlign", m_Legend.TextAlign)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_ViewWindow", m_Legend.DrawAtViewport)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_ShowTitle", m_Legend.DrawHeaders)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Scale", m_Legend.Scale)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Background_Color", m_Legend.BackColor)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Background_Show", m_Legend.DrawBackground)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_TextAlign", m_Legend.TextAlign)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_ViewWindow", m_Legend.DrawAtViewport)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_ShowTitle", m_Legend.DrawHeaders)
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Scale", m_Legend.Scale)
 
         ' The font is stored as text so it can be turned back into a Font with FontConverter.
         Dim fConverter As New FontConverter
-        SessionService.Set(Me.ProvidedName, "PropertyColor_Legend_Font", fConverter.ConvertToString(m_Legend.Font))
+        SessionService.Set(ProvidedName, "PropertyColor_Legend_Font", fConverter.ConvertToString(m_Legend.Font))
     End Sub
 
     Private Sub OnLegendChanged(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -255,20 +255,20 @@ Partial Public Class PropertyColoring
         chkCurrCat.Enabled = Not chkUsedColor.Checked
         chkCurrProp.Enabled = Not chkUsedColor.Checked
         cmdRefresh_Click(Nothing, Nothing)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_SetShowUsed", chkUsedColor.Checked)
-        SessionService.Set(Me.ProvidedName, "PropertyColor_SetShowEmpty", chkShowEmpties.Checked)
+        SessionService.Set(ProvidedName, "PropertyColor_SetShowUsed", chkUsedColor.Checked)
+        SessionService.Set(ProvidedName, "PropertyColor_SetShowEmpty", chkShowEmpties.Checked)
     End Sub
 
     Private Sub chkCurrCat_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCurrCat.CheckedChanged
         ' The used-colors option is only offered while both current category and current property
         ' are on.
         chkUsedColor.Enabled = chkCurrProp.Checked And chkCurrCat.Checked
-        SessionService.Set(Me.ProvidedName, "PropertyColor_SetAktCategory", chkCurrCat.Checked)
+        SessionService.Set(ProvidedName, "PropertyColor_SetAktCategory", chkCurrCat.Checked)
     End Sub
 
     Private Sub chkCurrProp_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCurrProp.CheckedChanged
         chkUsedColor.Enabled = chkCurrProp.Checked And chkCurrCat.Checked
-        SessionService.Set(Me.ProvidedName, "PropertyColor_SetAktProperty", chkCurrProp.Checked)
+        SessionService.Set(ProvidedName, "PropertyColor_SetAktProperty", chkCurrProp.Checked)
     End Sub
 
 #End Region
