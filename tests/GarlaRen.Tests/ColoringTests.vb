@@ -1,6 +1,6 @@
 Imports TORTERIO.XMLStructure
 
-''' <summary>J2-J6: choosing a property, colouring by it, by a pattern, removing it, switching it off and on.</summary>
+''' <summary>Choosing a property, colouring by it, by a pattern, removing it, switching it off and on.</summary>
 Public Class ColoringTests
 
     Private Shared ReadOnly White As Color = Color.FromArgb(255, 255, 255)

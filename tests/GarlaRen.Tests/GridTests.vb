@@ -1,6 +1,6 @@
 Imports TORTERIO.XMLStructure
 
-''' <summary>J11-J13: the colour-table grid, its filters and options, the database save and reload.</summary>
+''' <summary>The colour-table grid, its filters and options, the database save and reload.</summary>
 Public Class GridTests
 
     Private Shared Function GridRow(host As HostFixture, value As String) As Integer
@@ -144,7 +144,7 @@ Public Class GridTests
     End Sub
 End Class
 
-''' <summary>J14: the colour table exported to XML and imported again.</summary>
+''' <summary>The colour table exported to XML and imported again.</summary>
 Public Class DefinitionFileTests
 
     ''' <summary>Types the file name into the file dialog and confirms it.</summary>

@@ -1,7 +1,7 @@
 Imports TORTERIO
 Imports TORTERIO.XMLStructure
 
-''' <summary>J16-J18: calls of the host, printing, help and layout.</summary>
+''' <summary>Calls of the host, printing, help and layout.</summary>
 Public Class HostCallTests
 
     ''' <summary>A data collector that counts how often the colouring asks for the values.</summary>

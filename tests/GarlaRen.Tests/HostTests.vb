@@ -1,6 +1,6 @@
 Imports TORTERIO.XMLStructure
 
-''' <summary>J1: the host loads the plug-in.</summary>
+''' <summary>The host loads the plug-in.</summary>
 Public Class HostTests
 
     <Fact>

@@ -2,7 +2,7 @@ Imports System.IO
 Imports TORTERIO
 Imports TORTERIO.XMLStructure
 
-''' <summary>J7-J10: sums and counts, the legend on the drawing, the legend dialog, the export to Excel.</summary>
+''' <summary>Sums and counts, the legend on the drawing, the legend dialog, the export to Excel.</summary>
 Public Class LegendTests
 
     Private Const AreaSum As String = "SUM;Thema RAUM_NTTO_FLAECHE;FLAECHE"

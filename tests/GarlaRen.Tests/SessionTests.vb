@@ -1,6 +1,6 @@
 Imports TORTERIO
 
-''' <summary>J15: session values from other senders drive the plug-in; the host replays the last session.</summary>
+''' <summary>Session values from other senders drive the plug-in; the host replays the last session.</summary>
 Public Class SessionTests
 
     Private Shared Function Conditions(host As HostFixture) As String()
