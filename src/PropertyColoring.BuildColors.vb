@@ -198,7 +198,6 @@ Partial Public Class PropertyColoring
                                         Dim countlist = (From clr In elemsz.Keys Select Color = clr, Count = elemsz.Item(clr)).ToList
                                         Dim minvaluez As Integer = 0
                                         Dim maxvaluez As Integer = 0
-                                        FreeGewerkColors = CType(FreeGewerkColors.Clone, ArrayList)
 
                                         If countlist.Count > 0 Then
 
